@@ -306,7 +306,7 @@ Public Class frmUDP
     ' Parameters:
     '	none
     ' Returns:
-    '	0 - executed, -1 - error
+    '	The procedure's return value (0 - executed), -1 - error
     '----------------------------------------------------------------------
     Public Function ExecSP() As Integer
         Dim dsPm As DataSet
@@ -408,6 +408,7 @@ Public Class frmUDP
             Call m_oErrForm.RaiseError(ex)
             Return -1
         End Try
+        Return intRV
     End Function
 
     '----------------------------------------------------------------------

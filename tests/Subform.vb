@@ -1,0 +1,40 @@
+Imports System.IO
+Imports System.Reflection
+Imports Npgsql
+
+''' <summary>Joins frmUDP as its host does, drives it as the operator does and reads what it did.</summary>
+Module Subform
+    Public ReadOnly Output As New StringWriter
+    Public ReadOnly Errors As New StringWriter
+
+    ''' <summary>Clears the recorded rows and the console, then shows the subform for the task.</summary>
+    Public Function Show(task As XElement) As frmUDP
+        Dim fileName = Path.GetTempFileName()
+        task.Save(fileName)
+        Query("TRUNCATE udp_call")
+        Output.GetStringBuilder().Clear()
+        Errors.GetStringBuilder().Clear()
+        Console.SetOut(Output)
+        Console.SetError(Errors)
+        Dim form As New frmUDP With {.Task = New FlexFlow.Task(fileName)}
+        form.ShowSubForm()
+        Return form
+    End Function
+
+    ''' <summary>Types the value into the scan field and presses Enter.</summary>
+    Public Sub Scan(form As frmUDP, value As String)
+        Dim field = form.Controls("txtExtraData")
+        field.Text = value
+        Dim onKeyPress = GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic)
+        onKeyPress.Invoke(field, {New KeyPressEventArgs(ChrW(13))})
+    End Sub
+
+    Public Function Query(sql As String) As DataTable
+        Dim connectionString = If(Environment.GetEnvironmentVariable("UDP_CONNECTION"), "Host=localhost;Username=udp;Password=udp;Database=udp")
+        Dim table As New DataTable
+        Using adapter As New NpgsqlDataAdapter(sql, connectionString)
+            adapter.Fill(table)
+        End Using
+        Return table
+    End Function
+End Module
