@@ -1,18 +1,9 @@
 Imports Xunit
 
 Public Class ScanTests
-    Private ReadOnly m_ThreeSteps As XElement =
-        <Task>
-            <DISPLAYFORM>True</DISPLAYFORM>
-            <SPNAME>udp_record</SPNAME>
-            <SCANSEQUENCE><Setting Key="1">Board</Setting><Setting Key="2">Panel</Setting><Setting Key="3">Lot</Setting></SCANSEQUENCE>
-            <DATAPATTERN><Setting Key="1">B###</Setting><Setting Key="2">P-?</Setting><Setting Key="3">L*</Setting></DATAPATTERN>
-            <SCANMESSAGE><Setting Key="1">Scan the board</Setting><Setting Key="2">Scan the panel</Setting><Setting Key="3">Scan the lot</Setting></SCANMESSAGE>
-        </Task>
-
     <Fact>
     Public Sub EachStepIsPromptedAndTheScansAreRecordedWithTheirSteps()
-        Dim form = Subform.Show(m_ThreeSteps)
+        Dim form = Subform.Show(Subform.ExampleTask())
         Assert.Equal("Scan the board", form.Controls("lblHeader").Text)
         Assert.Equal("Board", form.Controls("lblCaption").Text)
         Assert.Same(form.Controls("txtExtraData"), form.ActiveControl)

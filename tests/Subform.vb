@@ -2,13 +2,21 @@ Imports System.IO
 Imports System.Reflection
 Imports Npgsql
 
-''' <summary>Joins frmUDP as its host does, drives it as the operator does and reads what it did.</summary>
+''' <summary>Joins frmUDP as the host example does, drives it as the operator does and reads what it did.</summary>
 Module Subform
     Public ReadOnly Output As New StringWriter
     Public ReadOnly Errors As New StringWriter
 
-    ''' <summary>Clears the recorded rows and the console, then shows the subform for the task.</summary>
-    Public Function Show(task As XElement) As frmUDP
+    ''' <summary>The example task, for a test to change.</summary>
+    Public Function ExampleTask() As XElement
+        Return XElement.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "task.xml"))
+    End Function
+
+    ''' <summary>
+    ''' Clears the recorded rows and the console, then shows the subform for the task, with the
+    ''' context given as the host example's Name=Value arguments.
+    ''' </summary>
+    Public Function Show(task As XElement, ParamArray context() As String) As frmUDP
         Dim fileName = Path.GetTempFileName()
         task.Save(fileName)
         Query("TRUNCATE udp_call")
@@ -16,7 +24,7 @@ Module Subform
         Errors.GetStringBuilder().Clear()
         Console.SetOut(Output)
         Console.SetError(Errors)
-        Dim form As New frmUDP With {.Task = New FlexFlow.Task(fileName)}
+        Dim form = Example.Program.CreateSubform({fileName}.Concat(context).ToArray())
         form.ShowSubForm()
         Return form
     End Function
