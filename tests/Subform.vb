@@ -24,6 +24,9 @@ Module Subform
         Errors.GetStringBuilder().Clear()
         Console.SetOut(Output)
         Console.SetError(Errors)
+        FlexFlow.UtilityMgr.SetCustomData("UDPPACKAGE", Nothing)
+        FlexFlow.StationMgr.CurrentStation = Nothing
+        FlexFlow.EmployeeMgr.CurrentEmployee = Nothing
         Dim form = Example.Program.CreateSubform({fileName}.Concat(context).ToArray())
         form.ShowSubForm()
         Return form
@@ -36,6 +39,10 @@ Module Subform
         Dim onKeyPress = GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic)
         onKeyPress.Invoke(field, {New KeyPressEventArgs(ChrW(13))})
     End Sub
+
+    Public Function Header(form As frmUDP) As String
+        Return form.Controls("lblHeader").Text
+    End Function
 
     Public Function Query(sql As String) As DataTable
         Dim connectionString = If(Environment.GetEnvironmentVariable("UDP_CONNECTION"), "Host=localhost;Username=udp;Password=udp;Database=udp")
