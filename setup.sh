@@ -11,6 +11,8 @@ if [ -n "$missing" ]; then
     $SUDO env DEBIAN_FRONTEND=noninteractive apt-get install -y -q $missing
 fi
 as_postgres() { if [ -z "$SUDO" ]; then runuser -u postgres -- "$@"; else sudo -u postgres "$@"; fi; }
+# A lock left by a server that no longer answers (an earlier boot) would stop the start.
+as_postgres pg_isready -q || [ $? != 2 ] || $SUDO rm -f /var/run/postgresql/.s.PGSQL.*
 $SUDO service postgresql start
 until as_postgres pg_isready -q; do sleep 1; done
 as_postgres psql -q -c "DO \$\$ BEGIN CREATE ROLE udp LOGIN PASSWORD 'udp'; EXCEPTION WHEN duplicate_object THEN END \$\$"
