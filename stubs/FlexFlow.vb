@@ -137,6 +137,9 @@ Namespace FlexFlow
     Public Class StoredProcBuilder
         Private ReadOnly m_Parameters As New List(Of NpgsqlParameter)
 
+        Public Shared ReadOnly Property ConnectionString As String =
+            If(Environment.GetEnvironmentVariable("UDP_CONNECTION"), "Host=localhost;Username=udp;Password=udp;Database=udp")
+
         Public Property StoredProcName As String
         Public ReadOnly Property ReturnDataSet As New DataSet
         Public ReadOnly Property ReturnValue As Object
@@ -148,9 +151,8 @@ Namespace FlexFlow
         End Sub
 
         Public Sub Execute()
-            Dim connectionString = If(Environment.GetEnvironmentVariable("UDP_CONNECTION"), "Host=localhost;Username=udp;Password=udp;Database=udp")
             Dim arguments = From parameter In m_Parameters Select parameter.ParameterName & " => @" & parameter.ParameterName
-            Using connection As New NpgsqlConnection(connectionString)
+            Using connection As New NpgsqlConnection(ConnectionString)
                 Dim command As New NpgsqlCommand("SELECT " & StoredProcName & "(" & String.Join(", ", arguments) & ")", connection)
                 command.Parameters.AddRange(m_Parameters.ToArray())
                 Call New NpgsqlDataAdapter(command).Fill(ReturnDataSet)

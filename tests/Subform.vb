@@ -45,9 +45,8 @@ Module Subform
     End Function
 
     Public Function Query(sql As String) As DataTable
-        Dim connectionString = If(Environment.GetEnvironmentVariable("UDP_CONNECTION"), "Host=localhost;Username=udp;Password=udp;Database=udp")
         Dim table As New DataTable
-        Using adapter As New NpgsqlDataAdapter(sql, connectionString)
+        Using adapter As New NpgsqlDataAdapter(sql, FlexFlow.StoredProcBuilder.ConnectionString)
             adapter.Fill(table)
         End Using
         Return table
