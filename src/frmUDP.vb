@@ -41,8 +41,8 @@ Public Class frmUDP
     Private Sub GetTaskSetting()
         Try
             m_StoredProcedureName = MyBase.Task.GetSetting(TST_SP_NAME)
-            ' CBool accepts "True"/"False" or a number. Any other text throws, and the settings
-            ' read after this one keep the values DisposeObject set.
+            ' CBool accepts "True"/"False" or a number. Any other text throws, and ShowSubForm
+            ' stops with the error.
             m_DisplayForm = CBool(MyBase.Task.GetSetting(TST_DISPLAY_FORM))
             m_ScanSequence = MyBase.Task.GetSettingCollection(TST_SCAN_SEQUENCE)
             m_DataFormat = MyBase.Task.GetSettingCollection(TST_DATA_PATTERN)
@@ -51,9 +51,9 @@ Public Class frmUDP
             ' raises an error for it.
             ReDim m_ExtraData(m_ScanSequence.Count() - 1)
         Catch ex As FFSystem.FFException
-            Call m_oErrForm.RaiseError(ex)
+            Throw
         Catch ex As Exception
-            Call m_oErrForm.RaiseError(ex)
+            Throw
         End Try
     End Sub
 
