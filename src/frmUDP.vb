@@ -151,7 +151,7 @@ Public Class frmUDP
     '	Value - Entered data
     ' Returns:
     '	Array index of the item that data pattern matched. - Pattern matched
-    '	0 with m_blnCheckPattern False - Pattern mismatched
+    '	0 with m_blnCheckPattern False - Pattern mismatched, or an error that reloaded the task group
     '	-1 - Error
     '----------------------------------------------------------------------
     Private Function CheckPattern(ByVal Value As String) As Integer
@@ -190,6 +190,7 @@ Public Class frmUDP
         Catch ex As Exception
             Call m_oErrForm.RaiseError(ex, "CheckPattern")
             Call MyBase.ReloadDefaultTaskGroup()
+            m_blnCheckPattern = False
         End Try
     End Function
 

@@ -31,6 +31,14 @@ Public Class ScanTests
 
         Subform.Scan(form, "sn55")
         Assert.Equal("Scan the panel", Subform.Header(form))
+
+        Dim task = Subform.ExampleTask()
+        task.<DATAPATTERN>.<Setting>(2).Value = "L["
+        form = Subform.Show(task)
+        For Each value In {"B123", "P-7", "L42"}
+            Subform.Scan(form, value)
+        Next
+        Assert.EndsWith("ReloadDefaultTaskGroup" & Environment.NewLine, Subform.Output.ToString())
     End Sub
 
     <Fact>
