@@ -436,8 +436,8 @@ Public Class frmUDP
     '   e - a set of event data
     '----------------------------------------------------------------------
     Private Sub txtExtraData_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtExtraData.KeyPress
-        ' Character 13 is the carriage return sent by the Enter key.
-        If Asc(e.KeyChar) = 13 Then
+        ' The Enter key sends a carriage return.
+        If e.KeyChar = ControlChars.Cr Then
             ' Blank input is ignored. The trimmed text is logged to the parent window before
             ' validation, so rejected scans are logged too.
             If txtExtraData.Text.Trim.Length <> 0 Then

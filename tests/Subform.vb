@@ -37,7 +37,7 @@ Module Subform
         Dim field = form.Controls("txtExtraData")
         field.Text = value
         Dim onKeyPress = GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic)
-        onKeyPress.Invoke(field, {New KeyPressEventArgs(ChrW(13))})
+        onKeyPress.Invoke(field, {New KeyPressEventArgs(ControlChars.Cr)})
     End Sub
 
     Public Function Header(form As frmUDP) As String
