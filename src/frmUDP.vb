@@ -159,14 +159,9 @@ Public Class frmUDP
             ' Patterns for the current step are separated by ";". For example, "A*;B###" gives two
             ' patterns, tried in order.
             Dim arrPattern() As String = m_DataFormat.Item(m_Index.ToString).Value.Split(";")
-            Dim lngStart As Integer
-            Dim lngEnd As Integer
             Dim intIndex As Integer
 
-            lngStart = LBound(arrPattern)
-            lngEnd = UBound(arrPattern)
-
-            For intIndex = lngStart To lngEnd
+            For intIndex = LBound(arrPattern) To UBound(arrPattern)
                 ' Like is case-sensitive under the default Option Compare Binary, so the pattern
                 ' is upper-cased here and the caller upper-cases Value. Wildcards follow Like: *
                 ' any run, ? one character, # one digit.
