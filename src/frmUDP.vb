@@ -312,7 +312,6 @@ Public Class frmUDP
         Dim oHashtable As New Hashtable
         Dim oHashtableSQLCommands As New Hashtable
         Dim intRowCount As Integer
-        Dim intRowTotal As Integer
         Dim oPackageCollection As FlexFlow.PackageCollection
 
         'Building StoredProcBuilder object
@@ -334,10 +333,8 @@ Public Class frmUDP
                         intRowCount = intRowCount + 1
                     Next
 
-                    intRowCount = 0
-                    intRowTotal = oHashtable.Count - 1
                     ' Row keys run from 0 to count-1, matching the zero-based m_ExtraData slots.
-                    For intRowCount = intRowCount To intRowTotal
+                    For intRowCount = 0 To oHashtable.Count - 1
                         oXMLDetailBuilder.Add(CType(oHashtable.Item(intRowCount), String), CType(m_ExtraData(intRowCount), String))
                     Next
                 End If
