@@ -253,8 +253,7 @@ Public Class frmUDP
             ' -1 means an exception was raised. A mismatch also returns 0, so the flag below
             ' decides whether the scan is accepted.
             If CheckPattern(Value.ToUpper) >= 0 Then ' Check for data pattern
-                If m_blnCheckPattern Then
-                Else
+                If Not m_blnCheckPattern Then
                     Exit Sub
                 End If
                 
