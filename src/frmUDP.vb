@@ -309,7 +309,6 @@ Public Class frmUDP
         Dim oXMLDetailBuilder As FlexFlow.XMLDetailBuilder
         Dim setting As FlexFlow.SettingsCollection.Setting
         Dim oHashtable As New Hashtable
-        Dim oHashtableSQLCommands As New Hashtable
         Dim intRowCount As Integer
         Dim oPackageCollection As FlexFlow.PackageCollection
 
